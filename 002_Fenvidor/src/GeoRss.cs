@@ -208,9 +208,10 @@ namespace Fenvidor
             // WriteAttributeString takes the qualified name literally, so this attribute is what
             // binds the georss prefix for every later georss:point and georss:line element.
             _xmlWriter.WriteAttributeString("xmlns:georss", "http://www.georss.org/georss");
-            _xmlWriter.WriteAttributeString("xmlns:shp", "http://www.mapfeed.example/gis");
             if (customAttributes == true)
                 _xmlWriter.WriteAttributeString("xmlns:shp", "http://mapfeed.example/xml");
+            else
+                _xmlWriter.WriteAttributeString("xmlns:shp", "http://www.mapfeed.example/gis");
             _xmlWriter.WriteWhitespace(Environment.NewLine);
         }
        

@@ -8,7 +8,7 @@ Imports EARTHLib
 ''' Google Earth.
 ''' </summary>
 Module ExportMap
-    Friend Sub test()
+    Friend Sub ExportMapToKml()
         Call doSaveGeoreferenced()
     End Sub
     Private Sub doSaveGeoreferenced()

@@ -555,7 +555,7 @@ Partial Public Class frmMapWin2KML
             Dim att As Fenvidor.gisAttribute
             att = New Fenvidor.gisAttribute
             att.FieldName = _currentKml.m_sAttributeName.Item(j)
-            att.FieldValue = GetAttribute(_currentKml.m_sAttributeNameIndex.Item(j), iIndex)
+            att.FieldValue = GetAttribute(_currentKml.m_sAttributeNameIndex(j), iIndex)
             gssAttributes.Add(att)
         Next
 

@@ -15,7 +15,7 @@ Imports System.Web
 Imports System.math
 Imports System.Collections.Hashtable
 Imports Shp2EIconManager
-Imports Interop.EARTHLib
+Imports EARTHLib
 
 
 #End Region
@@ -171,7 +171,7 @@ Partial Public Class frmMapWin2KML
     End Function
 
     Private Sub DataGridCell_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyCode = Keys.Delete Then
+        If e.KeyCode = System.Windows.Forms.Keys.Delete Then
             Dim cell As DataGridCell = Me.DataGrid1.CurrentCell
             ' Column 0 is FeatureID and is never cleared. Only field columns 1 to NumFields on
             ' existing shape rows can be set to DBNull.

@@ -116,6 +116,8 @@ Public Class Shape2KML
         End If
         If checkLicense = EncyptedLicense.LorvoBexLicense.Expired Then
             m_bValidLicense = False
+        ElseIf checkLicense = EncyptedLicense.LorvoBexLicense.LorvoBex Or checkLicense = EncyptedLicense.LorvoBexLicense.LorvoBexPro Then
+            m_bValidLicense = True
         End If
         ' Only detects a failure to create the Quick Map Overlay item.
         If m_Menu Is Nothing Then

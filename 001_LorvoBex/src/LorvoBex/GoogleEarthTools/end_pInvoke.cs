@@ -58,6 +58,24 @@ namespace LorvoBex.GoogleEarthTools
         }
     }
 
+    /// <summary>
+    /// The win32 USER32 window functions
+    /// </summary>
+    internal class user32
+    {
+        [DllImport("user32.dll")]
+        internal static extern IntPtr GetDesktopWindow();
+
+        [DllImport("user32.dll")]
+        internal static extern bool GetWindowRect(IntPtr hWnd, out RECT rect);
+
+        [DllImport("user32.dll")]
+        internal static extern IntPtr GetDC(IntPtr hWnd);
+
+        [DllImport("user32.dll")]
+        internal static extern int ReleaseDC(IntPtr hWnd, IntPtr hDc);
+    }
+
     internal struct SIZE
     {
         internal int Width;
