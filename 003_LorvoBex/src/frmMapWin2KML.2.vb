@@ -150,6 +150,7 @@ Partial Public Class frmMapWin2KML
 
             sLon = X.ToString(_nfi)
             sLat = Y.ToString(_nfi)
+            If _currentKml.m_bUseZ Then dHeightVal = pCoord.Z / If(_currentKml.m_bIsMetric, 1, 3.2808399)
 
             ' Coordinates are written lon,lat,alt with _nfi rather than the current culture. The
             ' string is cleared after each point, so every Point element holds exactly one
@@ -576,7 +577,7 @@ Partial Public Class frmMapWin2KML
             Dim sKMLCollection As New System.Collections.Specialized.StringCollection
             ' The collection returned by MultiGeometryPoly replaces the empty one created on the
             ' line above.
-            sKMLCollection = m_ShpHandler.MultiGeometryPoly(pShape, dAltVal, _currentKml.m_bIsMetric)
+            sKMLCollection = m_ShpHandler.MultiGeometryPoly(pShape, GetHeightVal(iFieldIndex), _currentKml.m_bIsMetric)
             If sKMLCollection.Count > 1 Then
                 Dim multi As XmlNode = m_KML.AddMultiGeometry(pPlacemark)
                 'each part will now be in a the string collection.
@@ -594,7 +595,7 @@ Partial Public Class frmMapWin2KML
         Else
 
             ' A single-part shape becomes one LineString whose vertices are joined in shape order,
-            ' all at the same altitude.
+            ' all at the same altitude unless the Z values are used.
             For j = 0 To pShape.numPoints - 1
                 p = pShape.Point(j)
                 Dim X, Y As Double
@@ -607,6 +608,7 @@ Partial Public Class frmMapWin2KML
                 End If
                 sLon = X.ToString(_nfi)
                 sLat = Y.ToString(_nfi)
+                If _currentKml.m_bUseZ Then dAltVal = p.Z / If(_currentKml.m_bIsMetric, 1, 3.2808399)
                 sCoordinateString = sCoordinateString & sLon & "," & sLat & "," & dAltVal.ToString(_nfi) & " "
             Next
             pElement = m_KML.AddLineString(pPlacemark, "", sCoordinateString, _currentKml.m_sExtrude, _currentKml.m_sTessellate, _currentKml.m_AltitudeMode)

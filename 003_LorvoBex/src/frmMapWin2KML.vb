@@ -186,9 +186,7 @@ Partial Public Class frmMapWin2KML
             ' The shape index is passed as the placemark id, so each placemark can be traced back
             ' to its source shape.
             m_xmlPlacemark = m_KML.CreatePlacemark(m_sFeatureName, m_sFName, iFid.ToString, m_snippetText, True, False)
-            ' The third argument is the position in the selection, whereas SortedWinMapPoint
-            ' passes the shape index.
-            ExtractPoint(m_xmlPlacemark, m_shp, j)
+            ExtractPoint(m_xmlPlacemark, m_shp, iFid)
             If _currentKml.m_bOrganizeByFolderAttribute Then
                 m_KML.AddPlacemarkToFeatureFolder(m_xmlPlacemark, m_xmlFolderNode, sFolderAtt, _currentKml.m_bFolderOpen, _currentKml.m_bFolderLocked)
             Else
