@@ -61,8 +61,14 @@ Public Class ExportTests
                                                       ed.cboFolderField.Text = "KIND"
                                                       ed.chkOrderFolders.Checked = True
                                                       ed.chkCreateCentroid.Checked = True
+                                                      ed.txtOpacity.Text = "50"
+                                                      ed.mnuMakeEditable.PerformClick()
                                                   End Sub, Sub(ed) ed.mnuSaveAs.PerformClick(), answers)
             Dim ns As XmlNamespaceManager = Kml(doc)
+            Assert.StartsWith(parks & "[$]", doc.SelectSingleNode("//k:Document", ns).Attributes("id").Value)
+            Dim style As XmlNode = doc.SelectSingleNode("//k:Style[@id='" & doc.SelectSingleNode("//k:Folder[k:name='green']/k:Placemark/k:styleUrl", ns).InnerText.TrimStart("#"c) & "']", ns)
+            Assert.Equal("80B48246", style.SelectSingleNode("k:PolyStyle/k:color", ns).InnerText)
+            Assert.Equal("1", style.SelectSingleNode("k:PolyStyle/k:fill", ns).InnerText)
             Assert.Equal({"Labels", "green", "water"}, doc.SelectNodes("//k:Document/k:Folder/k:name", ns).Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray)
             Dim parkMark As XmlNode = doc.SelectSingleNode("//k:Folder[k:name='green']/k:Placemark", ns)
             Assert.NotNull(parkMark.SelectSingleNode("k:Polygon/k:outerBoundaryIs", ns))
@@ -94,6 +100,27 @@ Public Class ExportTests
             Dim parts As XmlNodeList = doc.SelectNodes("//k:Placemark[@id='1']/k:MultiGeometry/k:LineString/k:coordinates", ns)
             Assert.Equal(2, parts.Count)
             Assert.Equal(30.48, Math.Round(Coordinates(parts(1))(0)(2), 2))
+        End Using
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SortedExportWithRolloverWritesPlacemarksInNameOrderUnderStyleMaps()
+        Dim wells As String = WriteShapefile("wells", Geo, Feature(Pt(15, 42), "NAME", "C"), Feature(Pt(15.1, 42), "NAME", "A"), Feature(Pt(15.2, 42), "NAME", "B"))
+        Dim host As MapWindow.MainForm = StartHost(wells)
+        Using answers As New Answers(Path.Combine(NewFolder(), "wells.kml"))
+            Dim doc As XmlDocument = Export(host, Sub(ed)
+                                                      ed.cboFeatureName.Text = "NAME"
+                                                      ed.chkOrderByFeatureName.Checked = True
+                                                      ed.chkRollOver.Checked = True
+                                                  End Sub, Sub(ed) ed.ToolStripButton1.PerformClick(), answers)
+            Dim ns As XmlNamespaceManager = Kml(doc)
+            Dim marks As XmlNodeList = doc.SelectNodes("//k:Placemark", ns)
+            Assert.Equal({"A", "B", "C"}, marks.Cast(Of XmlNode).Select(Function(p) p.SelectSingleNode("k:name", ns).InnerText).ToArray)
+            Dim map As XmlNode = doc.SelectSingleNode("//k:StyleMap[@id='" & marks(0).SelectSingleNode("k:styleUrl", ns).InnerText.TrimStart("#"c) & "']", ns)
+            For Each pair As XmlNode In map.SelectNodes("k:Pair", ns)
+                Assert.NotNull(doc.SelectSingleNode("//k:Style[@id='" & pair.SelectSingleNode("k:styleUrl", ns).InnerText.TrimStart("#"c) & "']", ns))
+            Next
         End Using
         host.Close()
     End Sub
