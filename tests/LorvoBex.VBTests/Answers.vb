@@ -14,8 +14,8 @@ Friend Class Answers
     Friend ReadOnly Files As New Queue(Of String)
     Friend Folder As String
     Friend PickColor As Drawing.Color = Drawing.Color.FromArgb(255, 128, 0)
-    ''' <summary>A test's own answer for a form; True when it answered.</summary>
-    Friend Custom As Func(Of Form, Boolean) = Function(f) False
+    ''' <summary>A test's own answers, by form type.</summary>
+    Friend ReadOnly Custom As New Dictionary(Of Type, Action(Of Form))
 
     Friend Sub New(ByVal ParamArray files() As String)
         For Each f As String In files
@@ -27,16 +27,19 @@ Friend Class Answers
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mTimer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-            If f.Visible AndAlso Not mDone.Contains(f) AndAlso Answer(f) Then
+            If f.Visible AndAlso Not mDone.Contains(f) AndAlso (Custom.ContainsKey(f.GetType) OrElse {"frmRegisterInfo", "MessageBoxForm", "DialogForm"}.Contains(f.GetType.Name)) Then
+                ' Answered from the form's own message loop, so that a dialog it opens is answered too.
                 mDone.Add(f)
+                f.BeginInvoke(New Action(Sub() Answer(f)))
             End If
         Next
     End Sub
 
-    Private Function Answer(ByVal f As Form) As Boolean
-        If Custom(f) Then
+    Private Sub Answer(ByVal f As Form)
+        If Custom.ContainsKey(f.GetType) Then
             Seen.Add(f.GetType.Name & ":" & f.Text)
-            Return True
+            Custom(f.GetType)(f)
+            Return
         End If
         Select Case f.GetType.Name
             Case "frmRegisterInfo"
@@ -61,11 +64,8 @@ Friend Class Answers
                     If TypeOf owner Is ColorDialog Then CType(owner, ColorDialog).Color = PickColor
                     f.DialogResult = DialogResult.OK
                 End If
-            Case Else
-                Return False
         End Select
-        Return True
-    End Function
+    End Sub
 
     Private Shared Function Button(ByVal f As Form, ByVal text As String) As Button
         Return f.Controls.OfType(Of Button).First(Function(b) b.Text = text)

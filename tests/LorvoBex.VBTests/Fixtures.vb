@@ -71,6 +71,16 @@ Friend Module Fixtures
         Return KmlEditor
     End Function
 
+    ''' <summary>Brings the editor tab that holds the button to the front, as a user must, and clicks it.</summary>
+    Friend Sub ClickOnTab(ByVal button As Button)
+        Dim c As Control = button
+        Do Until TypeOf c Is TabPage
+            c = c.Parent
+        Loop
+        CType(c.Parent, TabControl).SelectedTab = CType(c, TabPage)
+        button.PerformClick()
+    End Sub
+
     Friend Function Conversion(ByVal editor As frmMapWin2KML) As kmlUtil
         Return CType(GetType(frmMapWin2KML).GetField("_currentKml", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(editor), kmlUtil)
     End Function
