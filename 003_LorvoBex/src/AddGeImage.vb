@@ -64,7 +64,7 @@ Friend Class AddGeImage
     Private Function GetOutputInfo() As String
         Dim bCheck As Boolean
         Dim sFilePrefix As String = "Image"
-        Dim sOut As String = "C:\_TestData"
+        Dim sOut As String = mOutputDirectory
         CreateOutputFolder(sOut)
         Dim iCount As Integer = 0
         Dim sFilePath As String = sOut & "\" & sFilePrefix & iCount.ToString & ".jpg"
@@ -100,11 +100,11 @@ Friend Class AddGeImage
         Dim PWX As Double
         sPath = sPath
         PWY = (North - South) / jpegImage.Height
-        PWX = (West - East) / jpegImage.Width
+        PWX = (East - West) / jpegImage.Width
         Dim coordy As Double
         Dim coordx As Double
         coordy = North - PWY / 2
-        coordx = West - PWX / 2
+        coordx = West + PWX / 2
 
         If System.IO.File.Exists(sPath & "w") Then
             System.IO.File.Delete(sPath & "w")

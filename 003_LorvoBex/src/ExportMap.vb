@@ -57,9 +57,9 @@ Module ExportMap
                 q = Math.Round(imgMapSnapshot.XllCenter, 6)
                 Dim r As Double
                 ' Y of the top pixel row centre, built up from the lower-left centre. For example,
-                ' YllCenter 1000, Height 502 and dY 2 give 1000 + 500*2 = 2000. Abs keeps the
+                ' YllCenter 1000, Height 501 and dY 2 give 1000 + 500*2 = 2000. Abs keeps the
                 ' offset upward whatever the sign of dY.
-                r = Math.Round(imgMapSnapshot.YllCenter + Math.Abs((imgMapSnapshot.Height - 2) * p), 6)
+                r = Math.Round(imgMapSnapshot.YllCenter + Math.Abs((imgMapSnapshot.Height - 1) * p), 6)
                 p = Math.Round(p, 10)
                 sFullPathNameZ = Path.GetDirectoryName(sFullPathName) & "\" & Path.GetFileNameWithoutExtension(sFullPathName)
                 Dim toff As String
@@ -192,12 +192,12 @@ Module ExportMap
         fs.Close()
     End Sub
     Private Sub MakeTransparent(ByVal sPath As String)
-        Dim img As Image = Image.FromFile(sPath)
+        Dim img As Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(sPath)))
 
         Dim bmp As Bitmap
         bmp = CType(img, Bitmap)
         bmp.MakeTransparent(Color.White)
-        bmp.Save("C:\test.gif", Imaging.ImageFormat.Gif)
+        bmp.Save(sPath, Imaging.ImageFormat.Gif)
 
     End Sub
     Private Sub MakeTransparentGIF(ByVal sPath As String)

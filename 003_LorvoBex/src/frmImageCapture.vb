@@ -285,7 +285,7 @@ Public Class frmImageCapture
         'Part 2.
         'Calculate top left corner coordinate
         topLeftLong = khNW(0) - (pixelHeight / 2)
-        topLeftLat = khNW(1) - (pixelWidth / 2)
+        topLeftLat = khNW(1) + (pixelWidth / 2)
 
         'Part 3.
         'Create world file

@@ -305,9 +305,9 @@ namespace LorvoBex.GoogleEarthTools
 
             //calculate center coordinates of upper left cell
             TLy = khNW[0] - ((yCell / 2));
-            // A world file refers to the centre of the upper-left pixel, so half a cell is taken
-            // from the corner. With xCell 0.0005, west -10 gives TLx -10.00025.
-            TLx = khNW[1] - ((xCell / 2));
+            // A world file refers to the centre of the upper-left pixel, so half a cell is added
+            // to the corner. With xCell 0.0005, west -10 gives TLx -9.99975.
+            TLx = khNW[1] + ((xCell / 2));
             GEBmp.Dispose();
 
 
@@ -420,7 +420,7 @@ namespace LorvoBex.GoogleEarthTools
             
             //calculate center coordinates of upper left cell
             TLy = box.north - ((yCell / 2));
-            TLx = box.west - ((xCell / 2));
+            TLx = box.west + ((xCell / 2));
             
             GEBmp.Dispose();
 
