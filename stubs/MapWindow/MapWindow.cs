@@ -21,6 +21,7 @@ namespace MapWindow
         public static void Main(string[] args)
         {
             Application.EnableVisualStyles();
+            Application.ThreadException += (s, e) => MessageBox.Show(e.Exception.Message, "Plug-in error");
             var form = new MainForm();
             form.LoadPlugins(Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "Plugins", "lorvobex"));
             foreach (var path in args) form.Add(path);
