@@ -182,10 +182,11 @@ namespace MapWinGIS
         {
             using (var b = new Bitmap(ImageFileName)) Picture = new Bitmap(b);
             Filename = ImageFileName;
+            // The world file is name.jpgw or name.jgw: six lines, the last two the upper-left cell centre.
             string ext = Path.GetExtension(ImageFileName);
-            string world = new[] { ImageFileName + "w", Path.ChangeExtension(ImageFileName, ext.Length > 2 ? ext.Substring(0, 2) + ext.Substring(ext.Length - 1) + "w" : ".wld") }
-                .FirstOrDefault(File.Exists);
-            if (world != null)
+            string world = ImageFileName + "w";
+            if (!File.Exists(world) && ext.Length == 4) world = Path.ChangeExtension(ImageFileName, ext.Substring(0, 2) + ext[3] + "w");
+            if (File.Exists(world))
             {
                 var v = File.ReadAllLines(world).Take(6).Select(l => double.Parse(l, System.Globalization.CultureInfo.InvariantCulture)).ToArray();
                 dX = v[0]; dY = Math.Abs(v[3]); XllCenter = v[4]; YllCenter = v[5] - (Height - 1) * dY;
