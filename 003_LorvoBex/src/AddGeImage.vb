@@ -25,7 +25,6 @@ Friend Class AddGeImage
         clView.Azimuth = 0
         clView.Tilt = 0
         kh.setView(clView, EARTHLib.KHAltitudeModeEnum.khAltitudeModeGroundRelative, 3)
-        CaptureGEImage()
     End Sub
     Private Sub KhCapture()
         Dim bComplete As Boolean = True
@@ -95,7 +94,7 @@ Friend Class AddGeImage
     End Sub
     Private Sub GetJpegProperties(ByVal sPath As String)
         Dim jpegImage As System.Drawing.Bitmap
-        jpegImage = New System.Drawing.Bitmap(sPath)
+        jpegImage = New System.Drawing.Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sPath)))
         Dim PWY As Double
         Dim PWX As Double
         sPath = sPath

@@ -1,6 +1,6 @@
 // Stand-in for EARTHLib, Google Earth's COM API (Google Earth is a whole program and is not rebuilt here).
 // One shared view: its extents and the terrain points under the window corners follow from its position and range;
-// SaveScreenShot writes a blank JPEG of the render-window size; the files it is asked to open are recorded and printed.
+// SaveScreenShot writes a blank JPEG of the render-window size (Windows-style paths taken, as Google Earth took them); the files it is asked to open are recorded and printed.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -78,7 +78,7 @@ namespace EARTHLib
             using (var bmp = new Bitmap(Width, Height))
             {
                 using (var g = Graphics.FromImage(bmp)) g.Clear(Color.White);
-                bmp.Save(fileName, ImageFormat.Jpeg);
+                bmp.Save(MapWinGIS.Image.LocalPath(fileName), ImageFormat.Jpeg);
             }
         }
 

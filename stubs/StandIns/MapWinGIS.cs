@@ -180,12 +180,13 @@ namespace MapWinGIS
 
         public bool Open(string ImageFileName, ImageType FileType = ImageType.USE_FILE_EXTENSION, bool InRam = false, object cBack = null)
         {
-            using (var b = new Bitmap(ImageFileName)) Picture = new Bitmap(b);
+            string file = LocalPath(ImageFileName);
+            using (var b = new Bitmap(file)) Picture = new Bitmap(b);
             Filename = ImageFileName;
             // The world file is name.jpgw or name.jgw: six lines, the last two the upper-left cell centre.
-            string ext = Path.GetExtension(ImageFileName);
-            string world = ImageFileName + "w";
-            if (!File.Exists(world) && ext.Length == 4) world = Path.ChangeExtension(ImageFileName, ext.Substring(0, 2) + ext[3] + "w");
+            string ext = Path.GetExtension(file);
+            string world = file + "w";
+            if (!File.Exists(world) && ext.Length == 4) world = Path.ChangeExtension(file, ext.Substring(0, 2) + ext[3] + "w");
             if (File.Exists(world))
             {
                 var v = File.ReadAllLines(world).Take(6).Select(l => double.Parse(l, System.Globalization.CultureInfo.InvariantCulture)).ToArray();
@@ -199,11 +200,14 @@ namespace MapWinGIS
             string ext = Path.GetExtension(ImageFileName).ToLowerInvariant();
             ImageFormat format = FileType == ImageType.GIF_FILE || ext == ".gif" ? ImageFormat.Gif
                 : FileType == ImageType.JPEG_FILE || ext == ".jpg" || ext == ".jpeg" ? ImageFormat.Jpeg : ImageFormat.Bmp;
-            Picture.Save(ImageFileName, format);
+            Picture.Save(LocalPath(ImageFileName), format);
             return true;
         }
 
         public void Close() { Picture?.Dispose(); Picture = null; }
+
+        /// <summary>MapWinGIS took Windows paths; System.Drawing here reads a backslash as part of a file name.</summary>
+        internal static string LocalPath(string path) => path.Replace('\\', Path.DirectorySeparatorChar);
     }
 }
 

@@ -81,16 +81,21 @@ Public Class GoogleEarthTests
     End Sub
 
     <Fact>
-    Public Sub CaptureCurrentViewAddsTheScreenshotAsAGeoreferencedLayer()
+    Public Sub CaptureCurrentViewFromTheMenuAddsOneLevelledImageBesideItsWorldFile()
         Dim host As MapWindow.MainForm = StartHost(WriteShapefile("roads", Geo, Feature(Line(15, 42, 15.1, 42.1), "NAME", "Main")))
-        SetView(42, 15, 11132, 0)
+        Call New EARTHLib.KHInterface().setViewParams(42, 15, 11132, 30, 10, 1, 0)
         Dim shot As String = Path.Combine(Application.StartupPath, "Image0.jpg")
         Try
-            ClickMenu(host, "CaptureCurrentView")
+            CType(host.MainMenuStrip.Items("Shape2KmlMenu"), ToolStripMenuItem).DropDownItems("CaptureCurrentView").PerformClick()
+            Assert.Equal(2, host.Controls.OfType(Of ListBox).Single.Items.Count)
+            Assert.Equal(0.0, New EARTHLib.KHInterface().currentView(0).Azimuth)
+            Assert.Equal({"Image0.jpg", "Image0.jpgw"}, Directory.GetFiles(Application.StartupPath, "Image0.*").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+            Dim halfWidth As Double = 0.05 * 800 / 600 / Math.Cos(42 * Math.PI / 180)
+            Dim w As Double() = WorldFile(shot & "w")
+            Assert.Equal(2 * halfWidth / 800, w(0), 9)
+            Assert.Equal(15 - halfWidth + w(0) / 2, w(4), 9)
+            Assert.Equal(42.05 + w(3) / 2, w(5), 9)
             Dim image As MapWinGIS.Image = CType(host.Layers(1).GetObject, MapWinGIS.Image)
-            Assert.Equal(shot, image.Filename.Replace("\", "/"))
-            Assert.Equal(0.1 * 800 / 600 / Math.Cos(42 * Math.PI / 180) / 800, image.dX, 9)
-            Assert.Equal(0.1 / 600, image.dY, 9)
             Assert.Equal(42.05 - 0.1 / 600 * 599.5, image.YllCenter, 9)
         Finally
             File.Delete(shot)

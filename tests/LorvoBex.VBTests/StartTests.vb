@@ -10,7 +10,7 @@ Public Class StartTests
         Dim menu As ToolStripMenuItem = CType(host.MainMenuStrip.Items("Shape2KmlMenu"), ToolStripMenuItem)
         Dim items As String() = menu.DropDownItems.OfType(Of ToolStripMenuItem).Select(Function(i) i.Text).ToArray
         Assert.Equal("LorvoBex", menu.Text)
-        Assert.Equal({"Export to KML", "Quick Map Overlay", "Get Image from GE", "Help", "About", "Register LorvoBex"}, items)
+        Assert.Equal({"Export to KML", "Quick Map Overlay", "Get Image from GE", "Capture Current View", "Help", "About", "Register LorvoBex"}, items)
         Dim dat As String = GetType(frmMapWin2KML).Assembly.Location.Replace("LorvoBex.dll", "lorvobex.dat")
         Assert.Equal(EncyptedLicense.LorvoBexLicense.Evaluation, New EncyptedLicense(dat, True).LicenseVersion)
         host.Close()

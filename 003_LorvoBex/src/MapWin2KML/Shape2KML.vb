@@ -82,6 +82,11 @@ Public Class Shape2KML
         m_Menu2.Category = "KML Writer"
         m_Menu2.Enabled = True
 
+        m_Menu2 = mnus.AddMenu("CaptureCurrentView", c_MenuName)
+        m_Menu2.Text = "Capture Current View"
+        m_Menu2.Category = "KML Writer"
+        m_Menu2.Enabled = True
+
         ' Advanced Tools only appears for the full LorvoBex license type.
         If checkLicense = EncyptedLicense.LorvoBexLicense.LorvoBex Then
             m_Menu2 = mnus.AddMenu("GetGeImageColor", c_MenuName)
