@@ -1040,6 +1040,7 @@ Partial Public Class frmMapWin2KML
         '
         'DataGrid1
         '
+        Me.DataGrid1.AllowSorting = False
         Me.DataGrid1.DataMember = ""
         Me.DataGrid1.HeaderForeColor = System.Drawing.SystemColors.ControlText
         Me.DataGrid1.Location = New System.Drawing.Point(7, 28)

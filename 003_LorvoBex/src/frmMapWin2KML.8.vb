@@ -271,6 +271,10 @@ Partial Public Class frmMapWin2KML
                 Dim htbl As New Hashtable
                 'second, add the features in the selected table to a hashtable
                 Dim i As Integer
+                ' No grid row keeps the highlight of the view before, so only the selected features are reselected.
+                For i = 0 To _currentKml.m_table.Rows.Count - 1 Step 1
+                    DataGrid1.UnSelect(i)
+                Next
                 ' Keys are the FeatureIDs of m_selected. They are then reselected by value
                 ' wherever sorting placed them in m_table.
                 For i = 0 To _currentKml.m_selected.Rows.Count - 1 Step 1
@@ -428,11 +432,16 @@ Partial Public Class frmMapWin2KML
                         End If
                     End If
                     ' A Google Earth failure is ignored, so the MapWindow view below is still set
-                    ' to the same padded box.
+                    ' to the padded box, its corners reprojected back to the layer's own units.
                     Try
                         earth.setViewParams(CType(EyeLatitude, Double), CType(EyeLongitude, Double), CType(EyeAltitude, Double), 0, 0, 1, 0.2)
                     Catch
                     End Try
+                    If Trim(_currentKml.m_sfProjection) <> _currentKml._targetProjection Then
+                        clsShpHndlr.ReProjectPoint(Right, Top, _currentKml._targetProjection, _currentKml.m_sfProjection)
+                        clsShpHndlr.ReProjectPoint(Left, Bottom, _currentKml._targetProjection, _currentKml.m_sfProjection)
+                        clsMapWinExt.SetBounds(Left, Bottom, 0.0#, Right, Top, 0.0#)
+                    End If
                     .Extents = clsMapWinExt
                     ' Clean up
                     clsMapWinExt = Nothing

@@ -83,16 +83,19 @@ Public Class EditorTests
             editor.txtQueryString.Text = "MAIN"
             ClickOnTab(editor.btnSearch)
             Assert.Equal({0}, Enumerable.Range(0, host.NumSelected).Select(Function(i) host.SelectedShapes(i).ShapeIndex).ToArray)
-            editor.txtQueryString.Text = "i"
+            editor.txtQueryString.Text = "e"
             ClickOnTab(editor.btnSearch)
-            Assert.Equal({0, 1, 2}, Enumerable.Range(0, host.NumSelected).Select(Function(i) host.SelectedShapes(i).ShapeIndex).ToArray)
+            Assert.Equal({0, 2}, Enumerable.Range(0, host.NumSelected).Select(Function(i) host.SelectedShapes(i).ShapeIndex).ToArray)
 
-            editor.DataGrid1.UnSelect(1)
             ClickOnTab(editor.btnShowSelected)
             Assert.Equal(2, CType(editor.DataGrid1.DataSource, DataTable).Rows.Count)
             Assert.Equal("Show All", editor.btnShowSelected.Text)
             ClickOnTab(editor.btnShowSelected)
             Assert.Same(table, editor.DataGrid1.DataSource)
+            Assert.Equal({True, False, True}, {0, 1, 2}.Select(Function(r) editor.DataGrid1.IsSelected(r)))
+            ClickOnTab(editor.btnShowSelected)
+            Assert.Equal(2, CType(editor.DataGrid1.DataSource, DataTable).Rows.Count)
+            ClickOnTab(editor.btnShowSelected)
 
             Conversion(editor).gb_selected_column = 1
             editor.SortAscending.PerformClick()
@@ -100,15 +103,15 @@ Public Class EditorTests
             editor.SortDescending.PerformClick()
             Assert.Equal({"Spring", "Old mine", "Main well"}, table.DefaultView.Cast(Of DataRowView).Select(Function(r) CStr(r("NAME"))).ToArray)
 
-            host.ClearSelectedShapes()
-            host.AddByIndex(0, Drawing.Color.Yellow)
             ClickOnTab(editor.btnZoomToSelected)
             Dim view As EARTHLib.KHViewInfo = New EARTHLib.KHInterface().currentView(0)
-            Assert.Equal(15.0, view.Longitude, 6)
-            Assert.Equal(42.0, view.Latitude, 4)
-            Assert.Equal(2 * 85500, view.Range, 6)
-            Assert.Equal(15.0 - 1, host.Extents.xMin, 6)
-            Assert.Equal(42.0 + 1, host.Extents.yMax, 4)
+            Assert.Equal(15.012, view.Longitude, 3)
+            Assert.Equal(42.003, view.Latitude, 3)
+            Assert.Equal(2271.5, view.Range, 1.0)
+            Assert.Equal(500000 - 100, host.Extents.xMin, 1.0)
+            Assert.Equal(502000 + 100, host.Extents.xMax, 1.0)
+            Assert.Equal(4649776 - 36.2, host.Extents.yMin, 1.0)
+            Assert.Equal(4650500 + 36.2, host.Extents.yMax, 1.0)
 
             editor.DataGrid1.CurrentCell = New DataGridCell(0, 1)
             GetType(frmMapWin2KML).GetMethod("DataGridCell_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(editor, {Nothing, New KeyEventArgs(Keys.Delete)})
