@@ -58,7 +58,7 @@ namespace Fenvidor
             XmlDocument doc = new XmlDocument();
             XmlDeclaration xmldecl = doc.CreateXmlDeclaration("1.0", "utf-8", null);
             doc.AppendChild(xmldecl);
-            XmlElement root = doc.CreateElement("MainElement");
+            XmlElement root = doc.CreateElement("MainElement", "abc");
             doc.AppendChild(root);
             root.SetAttribute("xmlns", "abc");
             // Declaring the j prefix as an attribute makes the j elements below serialize with the
@@ -164,9 +164,9 @@ namespace Fenvidor
             XmlNode description_node = _rssDocument.CreateNode(XmlNodeType.Element, "description", "");
             XmlNode link_node = _rssDocument.CreateNode(XmlNodeType.Element, "link", "");
             XmlNode pubDate_node = _rssDocument.CreateNode(XmlNodeType.Element, "pubDate", "");
-            // The element is created with the literal name and an empty namespace. The georss
-            // prefix in the saved output depends on the declaration made in addRSSNode.
-            XmlNode point_node = _rssDocument.CreateNode(XmlNodeType.Element, "georss:point", "");
+            // The element is created in the georss namespace, which addRSSNode declares on the
+            // root, so the saved output reuses that georss prefix.
+            XmlNode point_node = _rssDocument.CreateNode(XmlNodeType.Element, "georss:point", "http://www.georss.org/georss");
 
             title_node.InnerText = title;
             description_node.InnerText = description;

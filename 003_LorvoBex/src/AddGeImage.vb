@@ -25,6 +25,7 @@ Friend Class AddGeImage
         clView.Azimuth = 0
         clView.Tilt = 0
         kh.setView(clView, EARTHLib.KHAltitudeModeEnum.khAltitudeModeGroundRelative, 3)
+        System.Threading.Thread.Sleep(3000) 'wait out the 3 second transition before the extents are read
     End Sub
     Private Sub KhCapture()
         Dim bComplete As Boolean = True
@@ -100,6 +101,7 @@ Friend Class AddGeImage
         sPath = sPath
         PWY = (North - South) / jpegImage.Height
         PWX = (East - West) / jpegImage.Width
+        jpegImage.Dispose()
         Dim coordy As Double
         Dim coordx As Double
         coordy = North - PWY / 2
@@ -110,12 +112,12 @@ Friend Class AddGeImage
         End If
         Dim fs As System.IO.FileStream
         fs = System.IO.File.Create(sPath & "w")
-        AddText(fs, PWX.ToString("0.#############") & System.Environment.NewLine)
+        AddText(fs, PWX.ToString("0.#############", System.Globalization.CultureInfo.InvariantCulture) & System.Environment.NewLine)
         AddText(fs, "0.0000000" & System.Environment.NewLine)
         AddText(fs, "0.0000000" & System.Environment.NewLine)
-        AddText(fs, PWY.ToString("-0.#############") & System.Environment.NewLine)
-        AddText(fs, coordx & System.Environment.NewLine)
-        AddText(fs, coordy & System.Environment.NewLine)
+        AddText(fs, PWY.ToString("-0.#############", System.Globalization.CultureInfo.InvariantCulture) & System.Environment.NewLine)
+        AddText(fs, coordx.ToString(System.Globalization.CultureInfo.InvariantCulture) & System.Environment.NewLine)
+        AddText(fs, coordy.ToString(System.Globalization.CultureInfo.InvariantCulture) & System.Environment.NewLine)
         fs.Close()
     End Sub
     Public Shared Sub AddText(ByVal fs As System.IO.FileStream, ByVal value As String)

@@ -81,14 +81,15 @@ Module ExportMap
                 ' A six-line world file holds pixel width, two zero rotation terms, pixel height,
                 ' then X and Y of the upper-left pixel centre. With no rotation, the lower-left X
                 ' equals the upper-left X.
+                ' The numbers are written with a "." separator whatever the locale.
                 FileOpen(100, Forms_Kml, OpenMode.Output)
-                PrintLine(100, dX)
+                PrintLine(100, dX.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 PrintLine(100, "0")
                 PrintLine(100, "0")
                 ' Negative because image rows run south while Y grows north.
-                PrintLine(100, "-" & p)
-                PrintLine(100, q)
-                PrintLine(100, r)
+                PrintLine(100, "-" & p.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                PrintLine(100, q.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                PrintLine(100, r.ToString(System.Globalization.CultureInfo.InvariantCulture))
                 FileClose(100)
             End If
             ' Failures while closing the image or opening the globe are swallowed, and the image
@@ -169,22 +170,23 @@ Module ExportMap
         AddGeImage.AddText(fs, "<kml xmlns=""http://earth.google.com/kml/2.1"">" & Environment.NewLine)
 
         AddGeImage.AddText(fs, "  <GroundOverlay>" & Environment.NewLine)
-        AddGeImage.AddText(fs, "    <name>" & sName & "</name>" & Environment.NewLine)
+        AddGeImage.AddText(fs, "    <name>" & System.Security.SecurityElement.Escape(sName) & "</name>" & Environment.NewLine)
         ' KML colour is aabbggrr. Alpha ab is 171 of 255, about 67%, over white, so the image is
         ' semi-transparent and untinted.
         AddGeImage.AddText(fs, "    <color>abffffff</color>" & Environment.NewLine)
         AddGeImage.AddText(fs, "    <Icon>" & Environment.NewLine)
         ' Holds the image path as saved, so the overlay depends on the image staying at that
         ' location.
-        AddGeImage.AddText(fs, "       <href>" & sPath & "</href>" & Environment.NewLine)
+        AddGeImage.AddText(fs, "       <href>" & System.Security.SecurityElement.Escape(sPath) & "</href>" & Environment.NewLine)
         AddGeImage.AddText(fs, "       <viewBoundScale>0.75</viewBoundScale>" & Environment.NewLine)
         AddGeImage.AddText(fs, "    </Icon>" & Environment.NewLine)
         AddGeImage.AddText(fs, "    <LatLonBox>" & Environment.NewLine)
-        ' Writes up to 13 decimals and never uses exponent notation.
-        AddGeImage.AddText(fs, "       <north>" & ymax.ToString("0.#############") & "</north>" & Environment.NewLine)
-        AddGeImage.AddText(fs, "       <south>" & ymin.ToString("0.#############") & "</south>" & Environment.NewLine)
-        AddGeImage.AddText(fs, "       <east>" & xmax.ToString("0.#############") & "</east>" & Environment.NewLine)
-        AddGeImage.AddText(fs, "       <west>" & xmin.ToString("0.#############") & "</west>" & Environment.NewLine)
+        ' Writes up to 13 decimals with a "." separator whatever the locale, and never uses
+        ' exponent notation.
+        AddGeImage.AddText(fs, "       <north>" & ymax.ToString("0.#############", System.Globalization.CultureInfo.InvariantCulture) & "</north>" & Environment.NewLine)
+        AddGeImage.AddText(fs, "       <south>" & ymin.ToString("0.#############", System.Globalization.CultureInfo.InvariantCulture) & "</south>" & Environment.NewLine)
+        AddGeImage.AddText(fs, "       <east>" & xmax.ToString("0.#############", System.Globalization.CultureInfo.InvariantCulture) & "</east>" & Environment.NewLine)
+        AddGeImage.AddText(fs, "       <west>" & xmin.ToString("0.#############", System.Globalization.CultureInfo.InvariantCulture) & "</west>" & Environment.NewLine)
         AddGeImage.AddText(fs, "    </LatLonBox>" & Environment.NewLine)
         AddGeImage.AddText(fs, "  </GroundOverlay>" & Environment.NewLine)
         AddGeImage.AddText(fs, "</kml>" & Environment.NewLine)
@@ -198,6 +200,7 @@ Module ExportMap
         bmp = CType(img, Bitmap)
         bmp.MakeTransparent(Color.White)
         bmp.Save(sPath, Imaging.ImageFormat.Gif)
+        bmp.Dispose()
 
     End Sub
     Private Sub MakeTransparentGIF(ByVal sPath As String)

@@ -150,9 +150,9 @@ Friend Class ShapeHandler2
                 newPoly.OuterRing = newRing
                 GetPolygonCollection.KmlPolygon.Add(newPoly)
             Else
-                ' A single-part shape has no outer ring to hold a hole. It is kept as an outer
-                ' ring and logged instead.
-                If NumParts = 1 Then
+                ' A single-part shape, or a first part, has no outer ring to hold a hole. It is
+                ' kept as an outer ring and logged instead.
+                If NumParts = 1 OrElse partNum = 0 Then
                     newPoly = New KmlPolygon
                     newPoly.OuterRing = newRing
                     GetPolygonCollection.KmlPolygon.Add(newPoly)
@@ -179,16 +179,15 @@ Friend Class ShapeHandler2
     ''' <remarks></remarks>
     Private Function CheckWindingOrder(ByVal ring As KmlRing) As Boolean
         ' Finds the lowest point, breaking ties by lowest X. The turn at that extreme vertex
-        ' gives the winding of the whole ring. With minimum Y starting at 1000, a ring whose Y
-        ' values are all 1000 or more keeps index 0.
+        ' gives the winding of the whole ring, whatever the size of the coordinates.
         Dim pointX As Double
         Dim npointX As Double
         Dim pointY As Double
         Dim npointY As Double
         Dim start As Integer = 1
 
-        Dim minx As Double = 1000
-        Dim miny As Double = 1000
+        Dim minx As Double = Double.MaxValue
+        Dim miny As Double = Double.MaxValue
         Dim locpt As Integer = 0
         Dim pt As Integer = 0
         Dim index As Integer = 0

@@ -117,8 +117,8 @@ Public Class frmImageCapture
     End Sub
 
     ''' <summary>
-    ''' Runs every 1000 ms. It also refreshes khViewExtents, which btnCapture_Click reads without
-    ''' fetching it again.
+    ''' Runs every 1000 ms and shows the viewer's extents; btnCapture_Click reads them again after
+    ''' levelling.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
@@ -173,9 +173,11 @@ Public Class frmImageCapture
             khViewInfoNEW.Tilt = 0  'view tilt (a tilt of "0" is vertically down; a tilt of "90" is parallel to the sea level)
 
             kh.setView(khViewInfoNEW, 1, 5) 'set the new view parameters
+            System.Threading.Thread.Sleep(5000) 'wait out the 5 second transition
         End If
 
         'Save the original image coordinates
+        khViewExtents = kh.currentViewExtents
         North = khViewExtents.North
         West = khViewExtents.West
         South = khViewExtents.South
@@ -281,6 +283,7 @@ Public Class frmImageCapture
         ' |-2.0 / 800| = 0.0025.
         pixelWidth = Math.Sqrt(((eastingDifference / image.Width) ^ 2))
         pixelHeight = Math.Sqrt(((northingDifference / image.Height) ^ 2))
+        image.Dispose()
 
         'Part 2.
         'Calculate top left corner coordinate

@@ -709,7 +709,7 @@ Partial Public Class frmMapWin2KML
                 If _currentKml.m_bCreateCentroids Then
                     Try
                         If bFirstPolygon Then
-                            CreateCentroidLabel(pElementNode, pShp, sName, sFID, sSnippet, j, sFeatureNumber)
+                            CreateCentroidLabel(pNode, pShp, sName, sFID, sSnippet, j, sFeatureNumber)
                         Else
                             ' jj is passed as totalFeats, so only the first feature in the
                             ' selection gets the special style number in AddCentroidLabel.

@@ -279,7 +279,7 @@ Partial Public Class frmMapWin2KML
                 If _currentKml.m_bCreateCentroids Then
                     Try
                         If bOneLabel Then
-                            CreateCentroidLabel(pTempElement, pShape, sFeatures, sDesc, sSnipet, k, sAttributes)
+                            CreateCentroidLabel(pDocElement, pShape, sFeatures, sDesc, sSnipet, k, sAttributes)
                         Else
                             ' The label element index is the 0-based shape index.
                             AddCentroidLabel(pFolder, pShape, sFeatures, sDesc, sSnipet, k, sAttributes, k)
@@ -413,10 +413,11 @@ Partial Public Class frmMapWin2KML
         ' export.
         If m_sLicenseInfo = "Expired" Then Exit Sub
 
-        ' This is cleared while the GeoRSS file is chosen and set back to True at the end.
+        ' This is cleared while the GeoRSS file is chosen and set back to True at the end, or
+        ' when the dialog is cancelled.
         _currentKml.m_bSaveAsKml = False
         GetSaveFileInfo()
-        If _currentKml.m_sFilePath = "" Then Exit Sub
+        If _currentKml.m_sFilePath = "" Then _currentKml.m_bSaveAsKml = True : Exit Sub
 
         m_GeoRss = New Fenvidor.GeoRss(_currentKml.m_sFilePath, _currentKml.m_bUseAttribute)
         m_GeoRss.writeChannel(_currentKml.m_sFeatureName, _
@@ -424,8 +425,9 @@ Partial Public Class frmMapWin2KML
                               "http://kmlexport.example", _
                               Date.Now.ToString)
 
-        ' The feed is closed only when StartRoutine returns True.
-        If StartRoutine() Then m_GeoRss.Close()
+        ' The feed is closed whether or not StartRoutine succeeds, so the file is released.
+        StartRoutine()
+        m_GeoRss.Close()
 
         _currentKml.m_bSaveAsKml = True
     End Sub
@@ -659,12 +661,11 @@ Partial Public Class frmMapWin2KML
             scMultiGeom = New System.Collections.Specialized.StringCollection
             scMultiGeom = shHand.MultiGeometryPoly(pShape, 0, _currentKml.m_bIsMetric)
 
-            ' Inside the loop each item replaces the previous one, so the result is the last
-            ' string. If there is only one item, the empty string is returned.
+            ' Each part's string is appended, so the result holds every part in order.
             If scMultiGeom.Count > 1 Then   ' it is a truly a multigeometry with holes
                 Dim k As Integer
                 For k = 0 To scMultiGeom.Count - 1
-                    sTempString = scMultiGeom.Item(k)
+                    sTempString = sTempString & scMultiGeom.Item(k)
                 Next
             End If
         Else 'not a multi

@@ -210,10 +210,11 @@ Partial Public Class frmMapWin2KML
 
 			End Select
 			_currentKml.m_sUnits = cboUnits.Text
-			' m_bIsMetric is only ever set to False here. Choosing another unit afterwards does
-			' not set it back.
+			' Feet clear m_bIsMetric; any other unit sets it back.
 			If _currentKml.m_sUnits = "feet" Then
 				_currentKml.m_bIsMetric = False
+			Else
+				_currentKml.m_bIsMetric = True
 			End If
 			_currentKml.m_sKmlLayerName = txtKmlLayerName.Text
 
@@ -315,7 +316,7 @@ Partial Public Class frmMapWin2KML
 						SortedWinMapPoint()
 					End If
 				Else
-					SortedPointGeoRss()
+					PointGeoRss()
 				End If
 			Else
 				If _currentKml.m_bSaveAsKml Then
@@ -350,7 +351,7 @@ Partial Public Class frmMapWin2KML
 						SortedWinMapPolyline()
 					End If
 				Else
-					SortedPointGeoRss()
+					PolylineGeoRss()
 				End If
 			Else
 				If _currentKml.m_bSaveAsKml Then
@@ -372,13 +373,13 @@ Partial Public Class frmMapWin2KML
 
 	Private Sub btnExport_Click_1(ByVal sender As Object, ByVal e As System.EventArgs)
 
-		StartRoutine()
+		If Not StartRoutine() Then Exit Sub
 		SaveFile()
 		Me.Close()
 	End Sub
 
 	Private Sub btnLoadInGE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-		StartRoutine()
+		If Not StartRoutine() Then Exit Sub
 		SaveFile()
 		Dim googleEarth As New EARTHLib.KHInterface
 		Try
@@ -391,7 +392,7 @@ Partial Public Class frmMapWin2KML
 	Private Sub btnLoadLink_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
 
-		StartRoutine()
+		If Not StartRoutine() Then Exit Sub
 
 		SaveFile()
 		Dim googleEarth As New EARTHLib.KHInterface
@@ -411,7 +412,7 @@ Partial Public Class frmMapWin2KML
 	''' is then saved over the same path without a dialog.
 	''' </summary>
 	Private Sub btnReloadLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-		StartRoutine()
+		If Not StartRoutine() Then Exit Sub
 		Dim googleEarth As New EARTHLib.KHInterface
 		Try
 			CreateNetworkLink(_currentKml.m_sKmlLayerName, _currentKml.m_sFilePath, False)
@@ -445,10 +446,10 @@ Partial Public Class frmMapWin2KML
 		sw.WriteLine("<?xml version=" & Chr(34) & "1.0" & Chr(34) & " encoding=" & Chr(34) & "UTF-8" & Chr(34) & "?>")
 		sw.WriteLine("<kml xmlns=" & Chr(34) & "http://earth.google.com/kml/2.0" & Chr(34) & ">")
 		sw.WriteLine("<NetworkLink>")
-		sw.WriteLine("<name>" & sName & "</name>")
+		sw.WriteLine("<name>" & System.Security.SecurityElement.Escape(sName) & "</name>")
 		sw.WriteLine("<flyToView>" & flyToValue & "</flyToView>")
 		sw.WriteLine("<Url>")
-		sw.WriteLine("<href>" & sFile & "</href>")
+		sw.WriteLine("<href>" & System.Security.SecurityElement.Escape(sFile) & "</href>")
 		sw.WriteLine("</Url>")
 		sw.WriteLine("</NetworkLink>")
 
@@ -724,20 +725,23 @@ Partial Public Class frmMapWin2KML
 			' selected rows there, with the map locked so it is not redrawn after every add.
 			If hti.Column = -1 Then
 				g_MW.View.LockMap()
-				g_MW.View.ClearSelectedShapes()
-				Dim l_handle As Integer = g_MW.Layers.CurrentLayer.GetHashCode
+				Try
+					g_MW.View.ClearSelectedShapes()
+					Dim l_handle As Integer = g_MW.Layers.CurrentLayer.GetHashCode
 
-				Dim oColorScheme As ShapefileColorScheme = g_MW.Layers(l_handle).ColoringScheme
+					Dim oColorScheme As ShapefileColorScheme = g_MW.Layers(l_handle).ColoringScheme
 
-				g_MW.Layers(l_handle).ColoringScheme = oColorScheme
-				For iSelectedRow = 0 To dtTempTable.Rows.Count - 1
-					If Me.DataGrid1.IsSelected(iSelectedRow) Then
+					g_MW.Layers(l_handle).ColoringScheme = oColorScheme
+					For iSelectedRow = 0 To dtTempTable.Rows.Count - 1
+						If Me.DataGrid1.IsSelected(iSelectedRow) Then
 
-						g_MW.View.SelectedShapes.AddByIndex(DataGrid1.Item(iSelectedRow, 0), g_MW.View.SelectColor)
+							g_MW.View.SelectedShapes.AddByIndex(DataGrid1.Item(iSelectedRow, 0), g_MW.View.SelectColor)
 
-					End If
-				Next
-				g_MW.View.UnlockMap()
+						End If
+					Next
+				Finally
+					g_MW.View.UnlockMap()
+				End Try
 			End If
 			dt = DataGrid1.DataSource
 

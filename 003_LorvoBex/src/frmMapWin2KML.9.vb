@@ -226,19 +226,20 @@ Partial Public Class frmMapWin2KML
     End Sub
     Private Sub btnRolloverColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRolloverColor.Click
 
-        _currentKml.m_sRolloverColor = GetColor(sender)
+        _currentKml.m_sRolloverColor = GetColor(sender, _currentKml.m_sRolloverColor)
 
     End Sub
     ''' <summary>
     ''' KML colours are written alpha, blue, green, red (aabbggrr), the reverse of HTML order. For
-    ''' example, R=255, G=128, B=0 gives "FF" &amp; "00" &amp; "80" &amp; "FF" = "FF0080FF".
+    ''' example, R=255, G=128, B=0 gives "FF" &amp; "00" &amp; "80" &amp; "FF" = "FF0080FF". Cancel
+    ''' gives back sCurrent and leaves the button as it is.
     ''' </summary>
-    Private Function GetColor(ByVal pButton As Button) As String
+    Private Function GetColor(ByVal pButton As Button, ByVal sCurrent As String) As String
         Dim sNewColor, sBlue, sGreen As String
         Dim oColorDialog As New ColorDialog
         Dim oColor As New Color
 
-        oColorDialog.ShowDialog()
+        If oColorDialog.ShowDialog() <> DialogResult.OK Then Return sCurrent
         oColor = oColorDialog.Color
 
         'Reverse HTML Colors
@@ -418,7 +419,7 @@ Partial Public Class frmMapWin2KML
         ' PictureUpdated fires.
         m_bNamedImage = False
         ChangeIcon = New BitmapViewerHost()
-        ChangeIcon.setBitmap(m_oNamedImage)
+        ChangeIcon.setBitmap(m_oNamedRolloverImage)
         ChangeIcon.Show()
 
     End Sub
@@ -480,11 +481,11 @@ Partial Public Class frmMapWin2KML
 
 #Region "Colors"
     Private Sub btnLabelColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLabelColor.Click
-        _currentKml.m_LabelColor = GetColor(sender)
+        _currentKml.m_LabelColor = GetColor(sender, _currentKml.m_LabelColor)
     End Sub
 
     Private Sub btnLabelRolloverColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLabelRolloverColor.Click
-        _currentKml.m_LabelRolloverColor = GetColor(sender)
+        _currentKml.m_LabelRolloverColor = GetColor(sender, _currentKml.m_LabelRolloverColor)
     End Sub
 #End Region
 
@@ -626,7 +627,7 @@ Partial Public Class frmMapWin2KML
         _currentKml.m_sFilePath = (sOutputDir & "\" & sFile & ".kml")
 
         'Parent KML Creation
-        StartRoutine()
+        If Not StartRoutine() Then Exit Sub
 
         'Save KML
         m_KML.SaveKml(_currentKml.m_sFilePath)

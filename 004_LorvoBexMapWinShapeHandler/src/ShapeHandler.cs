@@ -101,10 +101,10 @@ namespace LorvoBex.MapWinShapeHandler
                                 ptZ = ptZ / 3.2808399;
                         }
 
-                        // "###.#############" prints no leading zero, so 0.5 gives ".5" and 0
-                        // gives an empty string; up to 13 decimals are kept.
-                        lon = px.ToString("###.#############", nfi);
-                        lat = py.ToString("###.#############", nfi);
+                        // "0.#############" keeps the leading zero, so 0.5 gives "0.5" and 0
+                        // gives "0"; up to 13 decimals are kept.
+                        lon = px.ToString("0.#############", nfi);
+                        lat = py.ToString("0.#############", nfi);
 
                         //the actual coordinate triple, don't forget the decimal point or the last space !!
                         coordText = coordText +
@@ -154,8 +154,8 @@ namespace LorvoBex.MapWinShapeHandler
                             ptZ = ptZ / 3.2808399;
                     }
 
-                    lon = px.ToString("###.#############", nfi);
-                    lat = py.ToString("###.#############", nfi);
+                    lon = px.ToString("0.#############", nfi);
+                    lat = py.ToString("0.#############", nfi);
 
                     coordText = coordText +
                         lon;

@@ -26,5 +26,14 @@ public class GeoRssTests
         Assert.Equal("45.5,-122.6", doc.SelectSingleNode("/rss/channel/item[1]/georss:point", ns).InnerText);
         Assert.Equal("45.5 -122.6 45.6 -122.7", doc.SelectSingleNode("/rss/channel/item[2]/georss:line", ns).InnerText);
         Assert.Equal(2, doc.SelectNodes("/rss/channel/item/shp:DEPTH[. = '12 & 3']", ns).Count);
+
+        var built = new GeoRss(Path.GetTempFileName(), false);
+        built.writeRssHeader();
+        built.addRSSNode();
+        built.addChannel("Wells", "All wells", "http://example.org", "", "", "");
+        built.addItem("Well 1", "first", "http://example.org/1", "1", false, "", "45.5", "-122.6");
+        built.saveGeoRss(path);
+        doc.Load(path);
+        Assert.Equal("45.5,-122.6", doc.SelectSingleNode("/rss/channel/item/georss:point", ns).InnerText);
     }
 }

@@ -13,6 +13,7 @@ Friend Class Answers
     ''' <summary>Typed into the next file dialogs in turn; Nothing cancels.</summary>
     Friend ReadOnly Files As New Queue(Of String)
     Friend Folder As String
+    ''' <summary>Picked in colour dialogs; Color.Empty cancels.</summary>
     Friend PickColor As Drawing.Color = Drawing.Color.FromArgb(255, 128, 0)
     ''' <summary>A test's own answers, by form type.</summary>
     Friend ReadOnly Custom As New Dictionary(Of Type, Action(Of Form))
@@ -62,7 +63,7 @@ Friend Class Answers
                 Else
                     If TypeOf owner Is FolderBrowserDialog Then CType(owner, FolderBrowserDialog).SelectedPath = Folder
                     If TypeOf owner Is ColorDialog Then CType(owner, ColorDialog).Color = PickColor
-                    f.DialogResult = DialogResult.OK
+                    f.DialogResult = If(PickColor.IsEmpty, DialogResult.Cancel, DialogResult.OK)
                 End If
         End Select
     End Sub

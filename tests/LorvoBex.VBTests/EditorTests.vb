@@ -11,16 +11,18 @@ Public Class EditorTests
     End Function
 
     <Fact>
-    Public Sub GeoRssWritesPointsAsLatLonAndLinesAndRefusesPolygons()
-        Dim roads As String = WriteShapefile("roads", Geo, Feature(Line(15, 42, 15.1, 42.1), "NAME", "Main"))
+    Public Sub GeoRssWritesPointsAsLatLonAndLinesAndRefusesPolygonsAndACancelLeavesKmlExport()
+        Dim roads As String = WriteShapefile("roads", Geo, Feature(Line(15, 42, 15.1, 42.1), "NAME", "Main"), Feature(Factory.CreateMultiLineString({Line(16, 43, 16.1, 43.1), Line(17, 44, 17.1, 44.1)}), "NAME", "Loop"))
         Dim parks As String = WriteShapefile("parks", Geo, Feature(Factory.CreatePolygon(Ring(15, 42, 15, 42.1, 15.1, 42.1, 15, 42)), "NAME", "Park"))
         Dim host As MapWindow.MainForm = StartHost(Wells(), roads, parks)
         Dim feed As String = Path.Combine(NewFolder(), "wells.xml")
         Dim lineFeed As String = Path.Combine(NewFolder(), "roads.xml")
-        Using answers As New Answers(feed, lineFeed)
+        Dim kml As String = Path.Combine(NewFolder(), "wells.kml")
+        Using answers As New Answers(feed, lineFeed, Nothing, kml)
             host.CurrentLayer = 0
             Dim editor As frmMapWin2KML = OpenEditor(host)
             editor.cboFeatureName.Text = "NAME"
+            editor.chkOrderByFeatureName.Checked = True
             editor.tvAttributes.Nodes(1).Checked = True
             editor.chkRssExportAttributes.Checked = True
             editor.chkRssExportDescription.Checked = True
@@ -37,8 +39,15 @@ Public Class EditorTests
             editor.Close()
 
             host.CurrentLayer = 1
-            OpenEditor(host).btnGeoRss.PerformClick()
-            Assert.Equal("15,42 15.1,42.1", LoadKml(lineFeed).SelectSingleNode("//*[local-name()='line']").InnerText.Trim)
+            editor = OpenEditor(host)
+            editor.cboFeatureName.Text = "NAME"
+            editor.chkOrderByFeatureName.Checked = True
+            editor.btnGeoRss.PerformClick()
+            Dim lines As XmlDocument = LoadKml(lineFeed)
+            Assert.Equal("15,42 15.1,42.1", lines.SelectSingleNode("//item[title='Main']/*[local-name()='line']").InnerText.Trim)
+            Dim parts As String = lines.SelectSingleNode("//item[title='Loop']/*[local-name()='line']").InnerText
+            Assert.Contains("16,43", parts)
+            Assert.Contains("17,44", parts)
             KmlEditor.Close()
 
             host.CurrentLayer = 2
@@ -46,6 +55,12 @@ Public Class EditorTests
             Assert.Contains("message:GeoRSS currently only works with simple point and polyline shapefiles.", answers.Seen)
             Assert.Equal(2, answers.Seen.Where(Function(s) s.StartsWith("DialogForm")).Count)
             KmlEditor.Close()
+
+            host.CurrentLayer = 0
+            editor = OpenEditor(host)
+            editor.btnGeoRss.PerformClick()
+            editor.ToolStripButton1.PerformClick()
+            Assert.Equal(3, LoadKml(kml).SelectNodes("//*[local-name()='Placemark']").Count)
         End Using
         host.Close()
     End Sub
@@ -66,6 +81,22 @@ Public Class EditorTests
             Assert.Equal({"rivers.kml", "roads.kml", "trails.kml"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray)
             Assert.Equal(2, LoadKml(Path.Combine(folder, "rivers.kml")).SelectNodes("//*[local-name()='Placemark']").Count)
             Assert.Equal({"trails.shp", "roads.shp", "rivers.shp"}, Enumerable.Range(0, 3).Select(Function(h) host.Layers(h).ToString).ToArray)
+            KmlEditor.Close()
+            host.Close()
+
+            host = StartHost(WriteShapefile("lost", Nothing, Feature(Line(17, 45, 17.1, 45.1), "NAME", "Ridge")))
+            answers.Folder = NewFolder()
+            answers.Custom(GetType(frmBatch)) = Sub(f)
+                                                    Try
+                                                        CType(f, frmBatch).btnOK.PerformClick()
+                                                    Catch ex As Exception
+                                                        answers.Seen.Add("error:" & ex.Message)
+                                                    End Try
+                                                End Sub
+            answers.Custom(GetType(frmProjectionDialog)) = Sub(f) f.Close()
+            OpenEditor(host).btnExportDirectory.PerformClick()
+            Assert.Empty(Directory.GetFiles(answers.Folder))
+            Assert.DoesNotContain(answers.Seen, Function(s) s.StartsWith("error:"))
             KmlEditor.Close()
         End Using
         host.Close()
@@ -188,6 +219,8 @@ Public Class EditorTests
             ClickOnTab(editor.btnPointGraphic)
             Dim viewer As Shp2EIconManager.BitmapViewerHost = Application.OpenForms.OfType(Of Shp2EIconManager.BitmapViewerHost).Single
             viewer.Controls(0).Controls.OfType(Of Button).Single(Function(b) b.Name = "red-pushpin.png").PerformClick()
+            ClickOnTab(editor.btnLabelColor)
+            answers.PickColor = Drawing.Color.Empty
             ClickOnTab(editor.btnLabelColor)
             editor.ToolStripButton1.PerformClick()
             Dim doc As XmlDocument = LoadKml(out)

@@ -83,7 +83,20 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub SaveAsWritesLinesAndMultipartLinesAtATypedHeightInFeet()
+    Public Sub PolygonRingsAreToldApartByTheirWindingInMetres()
+        Dim shell As LinearRing = Ring(500000, 4649000, 500000, 4649400, 500400, 4649400, 500400, 4649000, 500000, 4649000)
+        ' An L-shaped hole, counter-clockwise, starting at its inner corner.
+        Dim hole As LinearRing = Ring(500200, 4649200, 500200, 4649300, 500100, 4649300, 500100, 4649100, 500300, 4649100, 500300, 4649200, 500200, 4649200)
+        Dim sf As New MapWinGIS.Shapefile
+        sf.Open(WriteShapefile("lots", Utm33, Feature(Factory.CreatePolygon(shell, {hole}), "NAME", "Lot")))
+        Dim zero As Boolean
+        Dim lot As KmlPolygonCollection = New ShapeHandler2().GetPolygonCollection(sf.Shape(0), 0, True, zero)
+        Assert.Single(lot.KmlPolygon)
+        Assert.Single(lot.KmlPolygon(0).InnerRing)
+    End Sub
+
+    <Fact>
+    Public Sub LinesAndMultipartLinesAreWrittenAtATypedHeightInFeetThenInMetres()
         Dim roads As String = WriteShapefile("roads", Geo, Feature(Line(15, 42, 15.1, 42.1), "NAME", "Main"), Feature(Factory.CreateMultiLineString({Line(16, 43, 16.1, 43.1), Line(17, 44, 17.1, 44.1)}), "NAME", "Split"))
         Dim host As MapWindow.MainForm = StartHost(roads)
         Using answers As New Answers(Path.Combine(NewFolder(), "roads.kml"))
@@ -92,7 +105,7 @@ Public Class ExportTests
                                                       ed.rdoInput.Checked = True
                                                       ed.txtHeight.Text = "100"
                                                       ed.cboUnits.Text = "feet"
-                                                  End Sub, Sub(ed) ed.ToolStripButton1.PerformClick(), answers)
+                                                  End Sub, Sub(ed) ed.ToolStripButton2.PerformClick(), answers)
             Dim ns As XmlNamespaceManager = Kml(doc)
             Dim oneLine As XmlNode = doc.SelectSingleNode("//k:Placemark[@id='0']/k:LineString", ns)
             Assert.Equal("absolute", oneLine.SelectSingleNode("k:altitudeMode", ns).InnerText)
@@ -100,6 +113,14 @@ Public Class ExportTests
             Dim parts As XmlNodeList = doc.SelectNodes("//k:Placemark[@id='1']/k:MultiGeometry/k:LineString/k:coordinates", ns)
             Assert.Equal(2, parts.Count)
             Assert.Equal(30.48, Math.Round(Coordinates(parts(1))(0)(2), 2))
+
+            Dim metres As String = Path.Combine(NewFolder(), "roads.kml")
+            answers.Files.Enqueue(metres)
+            KmlEditor.cboUnits.Text = "meters"
+            KmlEditor.ToolStripButton2.PerformClick()
+            doc = LoadKml(metres)
+            Assert.Equal(100.0, Coordinates(doc.SelectSingleNode("//k:Placemark[@id='0']/k:LineString/k:coordinates", Kml(doc)))(0)(2))
+            KmlEditor.Close()
         End Using
         host.Close()
     End Sub

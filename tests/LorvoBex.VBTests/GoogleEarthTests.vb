@@ -31,8 +31,11 @@ Public Class GoogleEarthTests
         host.Extents = view
         Dim map As AxMapWinGIS.AxMap = CType(host.GetOCX, AxMapWinGIS.AxMap)
         Dim folder As String = NewFolder()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Using New Answers(Path.Combine(folder, "map.jpg"), Path.Combine(folder, "map.bmp"), Path.Combine(folder, "map.gif"))
             ExportMap.ExportMapToKml()
+            Threading.Thread.CurrentThread.CurrentCulture = culture
             Dim cell As Double = 8000 / map.Width
             Dim w As Double() = WorldFile(Path.Combine(folder, "map.jgw"))
             Assert.Equal(cell, w(0), 6)
@@ -59,11 +62,7 @@ Public Class GoogleEarthTests
         Using answers As New Answers(shot, Nothing)
             ClickMenu(host, "GetGeImage")
             Dim capture As frmImageCapture = Application.OpenForms.OfType(Of frmImageCapture).Single
-            Dim waited As Stopwatch = Stopwatch.StartNew
-            Do While capture.txtMaxY.Text = "MaxY" AndAlso waited.ElapsedMilliseconds < 3000
-                Application.DoEvents()
-            Loop
-            Assert.Equal(42.05, Double.Parse(capture.txtMaxY.Text), 6)
+            ' Clicked at once, before the form's timer has read the view.
             capture.btnCapture.PerformClick()
             Assert.Equal(0.0, New EARTHLib.KHInterface().currentView(0).Tilt)
             Assert.StartsWith("GEOGCS[""GCS_WGS_1984""", File.ReadAllText(Path.ChangeExtension(shot, "prj")))
@@ -73,6 +72,11 @@ Public Class GoogleEarthTests
             Assert.Equal(-0.1 / 600, w(3), 9)
             Assert.Equal(15 - halfWidth + w(0) / 2, w(4), 9)
             Assert.Equal(42.05 + w(3) / 2, w(5), 9)
+            Dim waited As Stopwatch = Stopwatch.StartNew
+            Do While capture.txtMaxY.Text = "MaxY" AndAlso waited.ElapsedMilliseconds < 3000
+                Application.DoEvents()
+            Loop
+            Assert.Equal(42.05, Double.Parse(capture.txtMaxY.Text), 6)
             capture.btnCapture.PerformClick()
             Assert.Equal("Capture Cancelled", capture.lblImageCoords.Text)
             capture.Close()
@@ -85,6 +89,8 @@ Public Class GoogleEarthTests
         Dim host As MapWindow.MainForm = StartHost(WriteShapefile("roads", Geo, Feature(Line(15, 42, 15.1, 42.1), "NAME", "Main")))
         Call New EARTHLib.KHInterface().setViewParams(42, 15, 11132, 30, 10, 1, 0)
         Dim shot As String = Path.Combine(Application.StartupPath, "Image0.jpg")
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
             CType(host.MainMenuStrip.Items("Shape2KmlMenu"), ToolStripMenuItem).DropDownItems("CaptureCurrentView").PerformClick()
             Assert.Equal(2, host.Controls.OfType(Of ListBox).Single.Items.Count)
@@ -98,6 +104,7 @@ Public Class GoogleEarthTests
             Dim image As MapWinGIS.Image = CType(host.Layers(1).GetObject, MapWinGIS.Image)
             Assert.Equal(42.05 - 0.1 / 600 * 599.5, image.YllCenter, 9)
         Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
             File.Delete(shot)
             File.Delete(shot & "w")
         End Try

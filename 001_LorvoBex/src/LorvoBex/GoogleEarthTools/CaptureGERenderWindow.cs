@@ -49,8 +49,8 @@ namespace LorvoBex.GoogleEarthTools
         }
 
         /// <summary>
-        /// Always returns true. An empty file name still levels the view and records the extents
-        /// and corner points, but writes no files.
+        /// Returns false only when the render window gives no image. An empty file name still
+        /// levels the view and records the extents and corner points, but writes no files.
         /// </summary>
         internal bool CaptureGlobe(String sFileName) 
         {
@@ -83,9 +83,9 @@ namespace LorvoBex.GoogleEarthTools
                 newView.Tilt = 0;
 
                 kh.setView(newView, EARTHLib.KHViewTypeEnum.KH_VSV_NORMAL, 5.0); //5 second transition time
-                // The 3 second wait is shorter than the 5 second transition passed to setView, so
-                // the extents and corners below can be read while the globe is still moving.
-                Thread.Sleep(3000);//wait for GE to rotate the globe
+                // The wait matches the 5 second transition passed to setView, so the extents and
+                // corners below are read once the globe has stopped moving.
+                Thread.Sleep(5000);//wait for GE to rotate the globe
             }
 
             khViewExtents = kh.currentViewExtents;
@@ -105,6 +105,9 @@ namespace LorvoBex.GoogleEarthTools
                 int hwnd = ge.GetRenderHwnd();
 
                 Bitmap GEBmp = CaptureRenderWindow(hwnd);
+                // A minimized or zero-size render window gives no bitmap, so nothing is captured.
+                if (GEBmp == null)
+                    return false;
                 // Save to disk as jpeg
                 saveJpeg(sFileName, GEBmp, 100);
                 // Dispose of this image
@@ -215,14 +218,14 @@ namespace LorvoBex.GoogleEarthTools
             sb.AppendLine(@"    <GroundOverlay>");
 
             sb.Append(@"        <name>");
-            sb.Append(imageName);
+            sb.Append(System.Security.SecurityElement.Escape(imageName));
             sb.AppendLine(@"</name>");
 
             sb.AppendLine(@"        <Icon>");
             sb.Append(@"            <href>");
             // The full image path is written, not just the file name, so the overlay points at the
             // image where it was saved.
-            sb.Append(imagePath);
+            sb.Append(System.Security.SecurityElement.Escape(imagePath));
             sb.AppendLine(@"</href>");
             sb.AppendLine(@"        </Icon>");
 
