@@ -74,10 +74,9 @@ namespace LorvoBex.GoogleEarthTools
             // If reading the view threw, both flags stay true and no leveling is attempted.
             if (!resultTilt || !resultAzimuth)
             {
-                EARTHLib.KHViewInfo newView = new EARTHLib.KHViewInfoClass();
-                // The object created just above is replaced by the current normal view; only its
-                // azimuth and tilt are changed, so position and range are kept.
-                newView = (EARTHLib.KHViewInfo)kh.currentView(EARTHLib.KHViewTypeEnum.KH_VSV_NORMAL);
+                // Only the current normal view's azimuth and tilt are changed, so position and
+                // range are kept.
+                EARTHLib.KHViewInfo newView = kh.currentView(EARTHLib.KHViewTypeEnum.KH_VSV_NORMAL);
 
                 newView.Azimuth = 0;
                 newView.Tilt = 0;
@@ -266,13 +265,13 @@ namespace LorvoBex.GoogleEarthTools
         /// </summary>
         private void CaptureScreenCoords()
         {
-            double right = 1.0;
-            double left = -1.0;
+            double max = 1.0;
+            double min = -1.0;
 
-            khNW = (double[])kh.GetPointOnTerrainFromScreenCoords(left, right);
-            khSW = (double[])kh.GetPointOnTerrainFromScreenCoords(left, left);
-            khNE = (double[])kh.GetPointOnTerrainFromScreenCoords(right, right);
-            khSE = (double[])kh.GetPointOnTerrainFromScreenCoords(right, left);
+            khNW = (double[])kh.GetPointOnTerrainFromScreenCoords(min, max);
+            khSW = (double[])kh.GetPointOnTerrainFromScreenCoords(min, min);
+            khNE = (double[])kh.GetPointOnTerrainFromScreenCoords(max, max);
+            khSE = (double[])kh.GetPointOnTerrainFromScreenCoords(max, min);
 
         }
 
@@ -324,8 +323,8 @@ namespace LorvoBex.GoogleEarthTools
 
             //write world files needed parameters
             AddText(ref OFile, xCell.ToString("0.#################", provider) + Environment.NewLine);
-            AddText(ref OFile, zeropadding.ToString(provider) + Environment.NewLine);
-            AddText(ref OFile, zeropadding.ToString(provider) + Environment.NewLine);
+            AddText(ref OFile, zeropadding + Environment.NewLine);
+            AddText(ref OFile, zeropadding + Environment.NewLine);
             // The "-" in the format string makes the Y step negative, because image rows run
             // downward while latitude decreases.
             AddText(ref OFile, yCell.ToString("-0.#################", provider) + Environment.NewLine);
@@ -427,20 +426,18 @@ namespace LorvoBex.GoogleEarthTools
             
             GEBmp.Dispose();
 
-            string sPath = imagePath;
-
             //create worldfile
-            if (File.Exists(sPath + "w"))
-                File.Delete(sPath + "w");
+            if (File.Exists(imagePath + "w"))
+                File.Delete(imagePath + "w");
 
-            FileStream OFile = File.Create(sPath + "w");
+            FileStream OFile = File.Create(imagePath + "w");
 
             string zeropadding = "0.0000000";
 
             //write world files needed parameters
             AddText(ref OFile, xCell.ToString("0.##################", provider) + Environment.NewLine);
-            AddText(ref OFile, zeropadding.ToString(provider) + Environment.NewLine);
-            AddText(ref OFile, zeropadding.ToString(provider) + Environment.NewLine);
+            AddText(ref OFile, zeropadding + Environment.NewLine);
+            AddText(ref OFile, zeropadding + Environment.NewLine);
             AddText(ref OFile, yCell.ToString("-0.##################", provider) + Environment.NewLine);
             AddText(ref OFile, ((TLx).ToString("##.#################", provider)) + Environment.NewLine);
             AddText(ref OFile, (TLy).ToString("##.#################", provider) + Environment.NewLine);
@@ -458,23 +455,19 @@ namespace LorvoBex.GoogleEarthTools
         Bitmap CaptureRenderWindow(int hwnd)
         {
             RECT rc;
-            rc = new RECT();
-            IntPtr ptr = (IntPtr)hwnd;
 
-            user32.GetWindowRect(ptr, out rc);
+            user32.GetWindowRect((IntPtr)hwnd, out rc);
 
-            int iLeft = rc.Right - rc.Left;
+            int iWidth = rc.Right - rc.Left;
             int iHeight = rc.Bottom - rc.Top;
 
             IntPtr wind = user32.GetDesktopWindow();
 
-            Bitmap bmp = Window(wind, rc.Left, rc.Top, iLeft, iHeight);
-
-            return bmp;
+            return CaptureRegion(wind, rc.Left, rc.Top, iWidth, iHeight);
 
         }
 
-        System.Drawing.Bitmap Window(IntPtr wndHWND, int x, int y, int width, int height)
+        System.Drawing.Bitmap CaptureRegion(IntPtr wndHWND, int x, int y, int width, int height)
         {
             // Get the DC for the window 
             IntPtr wndDC = user32.GetDC(wndHWND);
