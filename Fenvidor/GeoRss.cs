@@ -32,23 +32,21 @@ namespace Fenvidor
         /// </summary>
         internal void writeRssHeader()
         {
-            XmlNode xmlHeader;
-            xmlHeader = _rssDocument.CreateProcessingInstruction("xml", "version=\"1.0\" encoding=\"UTF-8\"");
-            xmlHeader = _rssDocument.AppendChild(xmlHeader);
+            XmlNode xmlHeader = _rssDocument.CreateProcessingInstruction("xml", "version=\"1.0\" encoding=\"UTF-8\"");
+            _rssDocument.AppendChild(xmlHeader);
         }
 
         internal void addRSSNode()
         {
 
-            XmlQualifiedName qname = new XmlQualifiedName("georss", "http://www.georss.org/georss");
             _rss = _rssDocument.CreateNode(XmlNodeType.Element, "rss", "");
             // An attribute in the xmlns namespace is how XmlDocument declares a prefix. Here it
             // binds georss on the root.
             XmlAttribute attr = _rssDocument.CreateAttribute("xmlns", "georss", "http://www.w3.org/2000/xmlns/");
             attr.Value = "http://www.georss.org/georss";
 
-            _rss = _rssDocument.AppendChild(_rss);
-            attr = _rss.Attributes.Append(attr);
+            _rssDocument.AppendChild(_rss);
+            _rss.Attributes.Append(attr);
         }
 
         //test ns
@@ -123,7 +121,7 @@ namespace Fenvidor
         internal void addChannel(string title, string description, string link, string docs, string lastBuildDate, string pubDate)
         {
             _channel = _rssDocument.CreateNode(XmlNodeType.Element, "channel", "");
-            _channel = _rss.AppendChild(_channel);
+            _rss.AppendChild(_channel);
 
             XmlNode title_node = _rssDocument.CreateNode(XmlNodeType.Element, "title", "");
             XmlNode description_node = _rssDocument.CreateNode(XmlNodeType.Element, "description", "");
@@ -142,13 +140,13 @@ namespace Fenvidor
             // The generator text is fixed and does not depend on any argument.
             generator_node.InnerText = "LorvoBex V.1.44.96 http://mapfeed.example";
 
-            title_node = _channel.AppendChild(title_node);
-            description_node = _channel.AppendChild(description_node);
-            link_node = _channel.AppendChild(link_node);
-            docs_node = _channel.AppendChild(docs_node);
-            lastBuildDate_node = _channel.AppendChild(lastBuildDate_node);
-            pubDate_node = _channel.AppendChild(pubDate_node);
-            generator_node = _channel.AppendChild(generator_node);
+            _channel.AppendChild(title_node);
+            _channel.AppendChild(description_node);
+            _channel.AppendChild(link_node);
+            _channel.AppendChild(docs_node);
+            _channel.AppendChild(lastBuildDate_node);
+            _channel.AppendChild(pubDate_node);
+            _channel.AppendChild(generator_node);
         }
 
         /// <summary>
@@ -158,7 +156,7 @@ namespace Fenvidor
         internal void addItem(string title, string description, string link, string guid, bool isPermaLink, string pubDate, string latitude, string longitude)
         {
             XmlNode item = _rssDocument.CreateNode(XmlNodeType.Element, "item", "");
-            item = _channel.AppendChild(item);
+            _channel.AppendChild(item);
 
             XmlNode title_node = _rssDocument.CreateNode(XmlNodeType.Element, "title", "");
             XmlNode description_node = _rssDocument.CreateNode(XmlNodeType.Element, "description", "");
@@ -175,11 +173,11 @@ namespace Fenvidor
             // Gives the same "lat,lon" text as ItemWriter.
             point_node.InnerText = latitude + "," + longitude;
             
-            title_node = item.AppendChild(title_node);
-            description_node = item.AppendChild(description_node);
-            link_node = item.AppendChild(link_node);
-            pubDate_node = item.AppendChild(pubDate_node);
-            point_node = item.AppendChild(point_node);
+            item.AppendChild(title_node);
+            item.AppendChild(description_node);
+            item.AppendChild(link_node);
+            item.AppendChild(pubDate_node);
+            item.AppendChild(point_node);
         }
 
         /// <summary>
@@ -208,7 +206,7 @@ namespace Fenvidor
             // WriteAttributeString takes the qualified name literally, so this attribute is what
             // binds the georss prefix for every later georss:point and georss:line element.
             _xmlWriter.WriteAttributeString("xmlns:georss", "http://www.georss.org/georss");
-            if (customAttributes == true)
+            if (customAttributes)
                 _xmlWriter.WriteAttributeString("xmlns:shp", "http://mapfeed.example/xml");
             else
                 _xmlWriter.WriteAttributeString("xmlns:shp", "http://www.mapfeed.example/gis");
