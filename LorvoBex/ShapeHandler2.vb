@@ -58,7 +58,7 @@ Friend Class ShapeHandler2
     Friend Function GetPolygonCollection(ByVal shp As Shape, ByVal height As Double, ByVal IsMetric As Boolean, ByRef ZeroHeight As Boolean) As KmlPolygonCollection
         Dim numpts As Integer
         Dim begIndex As Integer, endIndex As Integer
-        Dim i As Integer, j As Integer
+        Dim i As Integer
         Dim nfi As System.Globalization.NumberFormatInfo
 
         ' Fixes "." as the decimal separator whatever the user's culture is.
@@ -69,11 +69,8 @@ Friend Class ShapeHandler2
         numpts = shp.numPoints
         Dim NumParts As Integer = shp.NumParts
 
-        Dim RingList As ArrayList
         Dim Reprojectpoly As Boolean
         Dim newRing As KmlRing
-        Dim polyString As String
-        Dim aShape As Integer
 
         Dim pLng As Double = 0.0
         Dim pLat As Double = 0.0
@@ -180,9 +177,7 @@ Friend Class ShapeHandler2
     Private Function CheckWindingOrder(ByVal ring As KmlRing) As Boolean
         ' Finds the lowest point, breaking ties by lowest X. The turn at that extreme vertex
         ' gives the winding of the whole ring, whatever the size of the coordinates.
-        Dim pointX As Double
         Dim npointX As Double
-        Dim pointY As Double
         Dim npointY As Double
         Dim start As Integer = 1
 

@@ -1,13 +1,10 @@
 #Region "Imports"
 
-#Region "Imports"
-
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.IO
 Imports System.IO.Directory
 Imports System.IO.Path
-Imports MapWinUtility
 Imports System.Drawing.Color
 Imports System.ComponentModel
 Imports MapWinGIS
@@ -17,8 +14,6 @@ Imports System.Collections.Hashtable
 Imports Shp2EIconManager
 Imports EARTHLib
 
-
-#End Region
 
 #End Region
 

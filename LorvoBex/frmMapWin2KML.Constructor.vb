@@ -1,10 +1,8 @@
 Option Strict Off
 Imports System.ComponentModel
-Imports MapWinGIS.ShapeType
 
 Imports System.Resources
 Imports System.Data.OleDb
-Imports MapWinUtility
 Imports MapWindow.Interfaces
 Imports System.xml
 Imports System.Globalization

@@ -9,7 +9,6 @@ Imports System.Collections
 Imports System.Collections.Specialized
 Imports System.Math
 Imports MapWinGIS
-Imports ShapeHandler
 #End Region
 
 Partial Public Class frmMapWin2KML
@@ -477,7 +476,6 @@ Partial Public Class frmMapWin2KML
 	''' extension.
 	''' </summary>
 	Private Sub LoadShapefile(ByVal sPath As String)
-		Dim ShapeFileTable As DataTable
 		Dim sf As New Shapefile
 		sf.Open(sPath)
 		_currentKml.m_sf = sf

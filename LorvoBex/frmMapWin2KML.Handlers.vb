@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports MapWinGeoProc
 Imports MapWinGIS
-Imports GeoRss.GeoAPI.Geometries
 Imports System.Xml
 Imports System.IO
 Imports Shp2EIconManager

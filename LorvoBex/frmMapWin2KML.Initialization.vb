@@ -5,11 +5,9 @@ Imports System.Windows.Forms
 Imports System.IO
 Imports System.IO.Path
 Imports System.xml
-Imports MapWinInterfaces
 Imports System.Reflection
 Imports Microsoft.Win32
 Imports Shp2EIconManager
-Imports GeoRss
 Imports System.XML.XmlNode
 
 Partial Public Class frmMapWin2KML

@@ -3,9 +3,6 @@ Option Strict On
 
 Imports MapWinGIS
 Imports System.Xml
-Imports MapWinInterfaces
-Imports GeoKMLLib
-Imports GeoKMLLib.KMLobjects
 Imports MapWinGeoProc
 Imports System.Globalization
 #End Region

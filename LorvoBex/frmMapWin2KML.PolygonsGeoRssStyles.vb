@@ -29,7 +29,7 @@ Partial Public Class frmMapWin2KML
         Dim shp As MapWinGIS.IShape
         Dim pDocElement As XmlNode = Nothing
         Dim pPlacemark As XmlNode
-        Dim DocId, sCount, FeatureKey As Integer
+        Dim sCount, FeatureKey As Integer
         Dim pFolder As XmlNode = Nothing
         Dim bPoly As Boolean
         Dim sFeature As String = ""
@@ -168,7 +168,6 @@ Partial Public Class frmMapWin2KML
         Dim pDocElement As XmlNode
         Dim pFolder As XmlNode
         Dim pShape As IShape
-        Dim sID As String
         Dim sFeatures As String
         Dim sDesc As String
         Dim sAttributes As String
@@ -646,7 +645,6 @@ Partial Public Class frmMapWin2KML
     End Sub
 
     Private Function ExtractPolylinePoints(ByRef pShape As MapWinGIS.Shape, ByVal iFieldIndex As Integer) As String
-        Dim j, dHeight As Double
         Dim i As Integer
         Dim pPoint As MapWinGIS.IPoint
         Dim sTempString As String = ""

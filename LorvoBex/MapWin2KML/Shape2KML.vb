@@ -1,5 +1,4 @@
 Imports MapWindow.Interfaces
-Imports GeoRSS
 
 Namespace MapWin2KML
 ''' <summary>
