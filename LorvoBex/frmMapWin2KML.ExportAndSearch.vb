@@ -225,7 +225,7 @@ Partial Public Class frmMapWin2KML
 			_currentKml.m_bDocLocked = chkDocLocked.Checked
 			_currentKml.m_bOrderFolders = chkOrderFolders.Checked
 
-			_currentKml.m_bExortAll = rdoExportAll.Checked
+			_currentKml.m_bExportAll = rdoExportAll.Checked
 			_currentKml.m_bExportView = rdoExportCurrentView.Checked
 			_currentKml.m_bExportSelected = rdoExportSelected.Checked
 

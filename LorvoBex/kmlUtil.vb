@@ -92,7 +92,7 @@ Friend Class kmlUtil
     ''' <summary>
     ''' The defaults export all features. Selected and view-only start off.
     ''' </summary>
-    Friend m_bExortAll As Boolean = True
+    Friend m_bExportAll As Boolean = True
     Friend m_bExportSelected As Boolean = False
     Friend m_bExportView As Boolean = False
     ''' <summary>
