@@ -30,7 +30,7 @@ namespace LorvoBex.MapWinShapeHandler
             MapWinGeoProc.SpatialReference.ProjectPoint(ref x, ref y, srcProj, destProj);
         }
 
-        public void ReProjectPoints(ref double x, ref double y, string srcProjection, string destProjection)
+        public void ReProjectPoint(ref double x, ref double y, string srcProjection, string destProjection)
         {
             MapWinGeoProc.SpatialReference.ProjectPoint(ref x, ref y, srcProjection, destProjection);
         }
@@ -77,8 +77,7 @@ namespace LorvoBex.MapWinShapeHandler
 
                     for (int k = j; k >= i; k--) //reverse order is correct for kml
                     {
-                        MapWinGIS.Point mapPt = new MapWinGIS.PointClass();
-                        mapPt = (MapWinGIS.Point)shp.get_Point(k);
+                        MapWinGIS.Point mapPt = shp.get_Point(k);
 
                         px = mapPt.x;
                         py = mapPt.y;
@@ -125,8 +124,7 @@ namespace LorvoBex.MapWinShapeHandler
             {
                 for (int k = numpts - 1; k > -1; k--) //reverse order is correct for kml
                 {
-                    MapWinGIS.Point mapPt = new MapWinGIS.PointClass();
-                    mapPt = (MapWinGIS.Point)shp.get_Point(k);
+                    MapWinGIS.Point mapPt = shp.get_Point(k);
 
                     px = mapPt.x;
                     py = mapPt.y;
@@ -142,7 +140,7 @@ namespace LorvoBex.MapWinShapeHandler
                         // ring starts and ends at the same height.
                         if (k == shp.numPoints - 1)
                         {
-                            ptZ = ((MapWinGIS.IPoint)(shp.get_Point(0))).Z;
+                            ptZ = shp.get_Point(0).Z;
                         }
                         if (IsMetric == false)
                             ptZ = ptZ / 3.2808399;

@@ -601,7 +601,7 @@ Partial Public Class frmMapWin2KML
                 If _currentKml.m_bReproject Then
                     Dim pSHP2KML As New LorvoBex.MapWinShapeHandler.ShapeHandler
                     ' The reprojected X and Y are read back from this call before formatting.
-                    pSHP2KML.ReProjectPoints(X, Y, _currentKml.m_sfProjection, _currentKml._targetProjection)
+                    pSHP2KML.ReProjectPoint(X, Y, _currentKml.m_sfProjection, _currentKml._targetProjection)
                 End If
                 sLon = X.ToString(_nfi)
                 sLat = Y.ToString(_nfi)

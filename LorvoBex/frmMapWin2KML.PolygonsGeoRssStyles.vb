@@ -674,7 +674,7 @@ Partial Public Class frmMapWin2KML
                 Dim dY As Double = pPoint.y
                 If _currentKml.m_bReproject Then
                     Dim oShapeHandler As New LorvoBex.MapWinShapeHandler.ShapeHandler
-                    oShapeHandler.ReProjectPoints(dX, dY, _currentKml.m_sfProjection, _currentKml._targetProjection)
+                    oShapeHandler.ReProjectPoint(dX, dY, _currentKml.m_sfProjection, _currentKml._targetProjection)
                 End If
 
                 sX = dX.ToString(_nfi)
